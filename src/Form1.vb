@@ -131,7 +131,7 @@ Public Class Form1
 
         For Each ver In vers
             Dim regk As Microsoft.Win32.RegistryKey
-            regk = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & ver & "\Excel\Resiliency\DisabledItems")
+            regk = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & ver & "\Excel\Resiliency\DisabledItems", True)
             If regk Is Nothing Then
                 Continue For
             End If
