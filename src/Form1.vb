@@ -30,6 +30,7 @@ Public Class Form1
             ' The vstolocal suffix makes Office load the add-in from this path instead of a
             ' ClickOnce cache.
             subkey.SetValue("Manifest", "file:///" & manifiest & "|vstolocal")
+            subkey.Close()
 
             ' Runs only after registration succeeded; it removes the whole DisabledItems key, not
             ' only this add-in's entries.
@@ -157,6 +158,7 @@ Public Class Form1
                 End If
 
             Next
+            regk.Close()
         Next
         Return nCount
 
