@@ -98,6 +98,7 @@ Public Class JobTests
     Public Sub WithoutConfigNeitherJobRuns()
         Dim config = Path.Combine(AppDir, "config.xml")
         File.Move(config, config & ".off")
+        Registry.CurrentUser.DeleteSubKeyTree(AddinKey, False)
         File.WriteAllText(Manifest, "")
         Dim mark = PlaceRepairProgram()
         Try
