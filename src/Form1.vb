@@ -54,16 +54,16 @@ Public Class Form1
 
         Dim appDir As String = AppDomain.CurrentDomain.BaseDirectory
         ' Unlike the manifest, the repair program is looked up in the app folder itself.
-        Dim fzfor As String = IO.Path.Combine(appDir, RepairExe)
+        Dim repairExePath As String = IO.Path.Combine(appDir, RepairExe)
 
-        If (Not IO.File.Exists(fzfor)) Then
+        If (Not IO.File.Exists(repairExePath)) Then
             If (MsgBox("没有找到修复程序,是否马上下载修复程序? ", MsgBoxStyle.YesNo) = MsgBoxResult.Yes) Then
                 Process.Start("http://www.addin-studio.example/WebService/app.aspx?action=needEnvSetup")
             End If
 
             Exit Sub
         End If
-        Diagnostics.Process.Start(fzfor)
+        Diagnostics.Process.Start(repairExePath)
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
