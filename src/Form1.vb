@@ -15,9 +15,9 @@ Public Class Form1
             ' beside the exe.
             appDir = appDir.TrimEnd(System.IO.Path.DirectorySeparatorChar)
             appDir = IO.Directory.GetParent(appDir).FullName
-            Dim manifiest As String = IO.Path.Combine(appDir, AddinName & ".vsto")
-            If (Not IO.File.Exists(manifiest)) Then
-                MsgBox("无法完成，原因：没有找到插件程序 " & manifiest)
+            Dim manifest As String = IO.Path.Combine(appDir, AddinName & ".vsto")
+            If (Not IO.File.Exists(manifest)) Then
+                MsgBox("无法完成，原因：没有找到插件程序 " & manifest)
                 Exit Sub
             End If
 
@@ -29,7 +29,7 @@ Public Class Form1
             subkey.SetValue("LoadBehavior", 3, Microsoft.Win32.RegistryValueKind.DWord)
             ' The vstolocal suffix makes Office load the add-in from this path instead of a
             ' ClickOnce cache.
-            subkey.SetValue("Manifest", "file:///" & manifiest & "|vstolocal")
+            subkey.SetValue("Manifest", "file:///" & manifest & "|vstolocal")
             subkey.Close()
 
             ' Runs only after registration succeeded; it removes the whole DisabledItems key, not
