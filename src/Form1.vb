@@ -122,7 +122,7 @@ Public Class Form1
         Dim vers As String()
         vers = New String() {"12.0", "14.0", "15.0", "16.0"}
 
-        Dim sDiabledKey As String()
+        Dim sValueNames As String()
         Dim ver As String
 
 
@@ -137,14 +137,14 @@ Public Class Form1
                 Continue For
             End If
 
-            sDiabledKey = regk.GetValueNames()
-            If sDiabledKey Is Nothing Then
+            sValueNames = regk.GetValueNames()
+            If sValueNames Is Nothing Then
                 Continue For
             End If
 
 
             Dim v As String
-            For Each v In sDiabledKey
+            For Each v In sValueNames
                 Dim bt As Byte()
                 bt = regk.GetValue(v)
 
