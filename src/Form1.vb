@@ -84,11 +84,6 @@ Public Class Form1
 
         Dim ver As String
 
-
-        Dim sAddin As String
-        sAddin = addinName
-        sAddin = sAddin.ToLower()
-
         For Each ver In vers
             Dim regk As Microsoft.Win32.RegistryKey
             regk = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Office\" & ver & "\Excel\Resiliency\DisabledItems")
